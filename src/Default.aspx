@@ -132,9 +132,6 @@
                         <td><asp:Label ID="lblEmaErr1" runat="server" ForeColor="Red" /></td>
                     </tr>
                 </table>
-                <asp:UpdateProgress ID="UpdateProgress1" runat="server" AssociatedUpdatePanelID="UpdatePanel1">
-                    <ProgressTemplate>Procesando, espere por favor...</ProgressTemplate>
-                </asp:UpdateProgress>
                 <p>
                     <asp:Button ID="btnFac" runat="server" Text="Facturar" />
                     <asp:Image ID="imgFac" runat="server" AlternateText="Factura" />
@@ -153,6 +150,9 @@
                 </p>
             </ContentTemplate>
         </asp:UpdatePanel>
+        <asp:UpdateProgress ID="UpdateProgress1" runat="server" AssociatedUpdatePanelID="UpdatePanel1">
+            <ProgressTemplate>Procesando, espere por favor...</ProgressTemplate>
+        </asp:UpdateProgress>
     </form>
 </body>
 </html>

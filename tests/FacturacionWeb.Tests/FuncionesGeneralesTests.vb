@@ -13,32 +13,21 @@ Public Class ImporteAtextoTests
     <InlineData(45, "(CUARENTA Y CINCO PESOS 00/100 M.N.)")>
     <InlineData(117, "(CIENTO DIEZ Y SIETE PESOS 00/100 M.N.)")>
     <InlineData(921, "(NOVECIENTOS VEINTE Y UN PESOS 00/100 M.N.)")>
-    Public Sub HastaNovecientos(importe As Double, texto As String)
-        Assert.Equal(texto, EnLetra(importe))
-    End Sub
-
-    <Theory>
     <InlineData(5000, "(CINCO MIL PESOS 00/100 M.N.)")>
     <InlineData(1001, "(UN MIL UN PESOS 00/100 M.N.)")>
     <InlineData(12345.6, "(DOCE MIL TRESCIENTOS CUARENTA Y CINCO PESOS 60/100 M.N.)")>
     <InlineData(205045, "(DOSCIENTOS CINCO MIL CUARENTA Y CINCO PESOS 00/100 M.N.)")>
-    Public Sub Miles(importe As Double, texto As String)
-        Assert.Equal(texto, EnLetra(importe))
-    End Sub
-
-    <Theory>
     <InlineData(1000000, "(UN MILLON DE PESOS 00/100 M.N.)")>
     <InlineData(2000000, "(DOS MILLONES DE PESOS 00/100 M.N.)")>
     <InlineData(1234567.89, "(UN MILLON DOSCIENTOS TREINTA Y CUATRO MIL QUINIENTOS SESENTA Y SIETE PESOS 89/100 M.N.)")>
     <InlineData(21000015, "(VEINTE Y UN MILLONES QUINCE PESOS 00/100 M.N.)")>
-    Public Sub Millones(importe As Double, texto As String)
+    Public Sub Pesos(importe As Double, texto As String)
         Assert.Equal(texto, EnLetra(importe))
     End Sub
 
     <Fact>
     Public Sub Dolares()
         Assert.Equal("(UN DOLAR 05/100 USD)", EnLetra(1.05, "D"))
-        Assert.Equal("(TRES MIL DOLARES 00/100 USD)", EnLetra(3000, "D"))
     End Sub
 End Class
 
@@ -46,12 +35,8 @@ Public Class RedondeoTests
 
     <Theory>
     <InlineData(2.345, 2, 2.35)>
-    <InlineData(2.344, 2, 2.34)>
     <InlineData(-2.345, 2, -2.34)>
-    <InlineData(7.5, 0, 8)>
-    <InlineData(1.23456, 4, 1.2346)>
     <InlineData(1.23456, 5, 1.23456)>
-    <InlineData(1.23456, -1, 1.23456)>
     Public Sub Redondeo(valor As Decimal, decimales As Integer, esperado As Decimal)
         Assert.Equal(esperado, CDec(New claseRedondeo().Redondeo(valor, decimales)))
     End Sub

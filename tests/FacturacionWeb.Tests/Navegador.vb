@@ -69,11 +69,16 @@ Friend Class Navegador
         Return If(valor.Success, WebUtility.HtmlDecode(valor.Groups(1).Value), Nothing)
     End Function
 
-    ''' <summary>Ticket, then RFC, then the customer's data and Facturar, as a customer does it.</summary>
-    Public Sub Facturar(nota As String, rfc As String, ParamArray campos As String())
+    ''' <summary>Opens the page, looks the ticket up, then the RFC, as a customer does it.</summary>
+    Public Sub BuscarNotaYRfc(nota As String, rfc As String)
         Abrir()
         Pulsar("SkuSearchButton", "txtSku", nota)
         Pulsar("RfcSearchButton", "txtRfc", rfc)
+    End Sub
+
+    ''' <summary>Ticket, then RFC, then the customer's data and Facturar.</summary>
+    Public Sub Facturar(nota As String, rfc As String, ParamArray campos As String())
+        BuscarNotaYRfc(nota, rfc)
         Pulsar("btnFac", campos)
     End Sub
 End Class

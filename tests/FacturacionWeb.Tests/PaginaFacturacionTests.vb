@@ -8,10 +8,8 @@ Public Class PaginaFacturacionTests
 
     <Fact>
     Public Sub AbrirPagina_MuestraLaEmpresaYLosCatalogosDelBackEnd()
-        navegador.Abrir()
+        navegador.BuscarNotaYRfc("1003", "XEXX010101000")
         Assert.Equal("ABARROTES LA SIERRA SA DE CV", navegador.Texto("lblNomEmp"))
-        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
-        navegador.Pulsar("RfcSearchButton", "txtRfc", "XEXX010101000")
         Assert.Equal({"G01", "*G03", "S01"}, navegador.Opciones("cmbUsoCfdi"))
         Assert.Equal({"601", "612", "626"}, navegador.Opciones("cmbRegimenFiscal").Select(Function(o) o.TrimStart("*"c)))
     End Sub
@@ -57,9 +55,7 @@ Public Class PaginaFacturacionTests
 
     <Fact>
     Public Sub BuscarRfc_Conocido_LlenaElFormulario()
-        navegador.Abrir()
-        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
-        navegador.Pulsar("RfcSearchButton", "txtRfc", "cagm800101ab9")
+        navegador.BuscarNotaYRfc("1003", "cagm800101ab9")
         Assert.Equal("***  Modificar información  ***", navegador.Texto("lblMsg4"))
         Assert.Equal({"CAGM800101AB9", "MARIA CASTRO GARCIA", "64000", "maria@example.com"},
                      {navegador.Valor("txtRfc"), navegador.Valor("txtNom"), navegador.Valor("txtCp"), navegador.Valor("txtEma")})
@@ -69,9 +65,7 @@ Public Class PaginaFacturacionTests
 
     <Fact>
     Public Sub BuscarRfc_Nuevo_EsAltaConPaisMexico()
-        navegador.Abrir()
-        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
-        navegador.Pulsar("RfcSearchButton", "txtRfc", "NUEV900101AAA")
+        navegador.BuscarNotaYRfc("1003", "NUEV900101AAA")
         Assert.Equal("***  Nueva Alta  ***", navegador.Texto("lblMsg4"))
         Assert.Equal({"", "MEXICO"}, {navegador.Valor("txtNom"), navegador.Valor("txtPai")})
     End Sub
@@ -80,9 +74,7 @@ Public Class PaginaFacturacionTests
     <InlineData("ABC010101")>
     <InlineData("ABC0101011AB")>
     Public Sub BuscarRfc_CortoOQueTerminaEnLetraDistintaDeA_SeRechaza(rfc As String)
-        navegador.Abrir()
-        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
-        navegador.Pulsar("RfcSearchButton", "txtRfc", rfc)
+        navegador.BuscarNotaYRfc("1003", rfc)
         Assert.Equal("RFC no válido", navegador.Texto("lblMsg8"))
         Assert.Null(navegador.Texto("lblMsg4"))
     End Sub
@@ -103,9 +95,7 @@ Public Class PaginaFacturacionTests
             Assert.StartsWith("%PDF-", New StreamReader(zip.GetEntry(nombre & ".pdf").Open).ReadLine)
         End Using
 
-        navegador.Abrir()
-        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
-        navegador.Pulsar("RfcSearchButton", "txtRfc", "FACT850505AB1")
+        navegador.BuscarNotaYRfc("1003", "FACT850505AB1")
         Assert.Equal({"FERRETERIA EL CLAVO", "compras@clavo.mx"}, {navegador.Valor("txtNom"), navegador.Valor("txtEma")})
     End Sub
 
@@ -119,9 +109,7 @@ Public Class PaginaFacturacionTests
 
     <Fact>
     Public Sub OtroRfcYCancelar_LimpianSuParteDelFormulario()
-        navegador.Abrir()
-        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
-        navegador.Pulsar("RfcSearchButton", "txtRfc", "CAGM800101AB9")
+        navegador.BuscarNotaYRfc("1003", "CAGM800101AB9")
         navegador.Pulsar("btnReg")
         Assert.Equal("", navegador.Valor("txtRfc"))
         Assert.True(navegador.Habilitado("txtRfc"))
