@@ -77,8 +77,8 @@ Public Class _Default
                 WriteLog("Borrar ZIP - " & sTmpFileName & ".Zip -- " & ex9.Message, "ERROR")
             End Try
 
-            If errFiles < 2 Then
-                ZipFiles(Server.MapPath("Docs") & "\" & sTmpFileName & ".zip", Session("templocalpath") & "\*")
+            If errFiles < 2 AndAlso Not ZipFiles(Server.MapPath("Docs") & "\" & sTmpFileName & ".zip", Session("templocalpath") & "\*") Then
+                errFiles = 2
             End If
 
             Try
@@ -97,7 +97,7 @@ Public Class _Default
                 WriteLog("Borrar XML - " & ex8.Message, "ERROR")
             End Try
 
-            GetPdfXml = sTmpFileName & ".zip"
+            GetPdfXml = If(errFiles < 2, sTmpFileName & ".zip", String.Empty)
         Catch ex As Exception
             WriteLog("ERROR GetPdfXml " & factura, "ERROR")
             GoTo Salida
@@ -419,8 +419,8 @@ Salida:
         ActivarInactivar_Rfc(False)
 
         Try 'Borra temp.zip
-            If File.Exists(Server.MapPath("Docs") & "\" & Session("filename") & ".zip") Then
-                File.Delete(Server.MapPath("Docs") & "\" & Session("filename") & ".zip")
+            If File.Exists(Server.MapPath("Docs") & "\" & Session("filename").Replace(" ", "_") & ".zip") Then
+                File.Delete(Server.MapPath("Docs") & "\" & Session("filename").Replace(" ", "_") & ".zip")
             End If
         Catch ex As Exception
 
@@ -628,7 +628,7 @@ Salida:
 
         mStrLogpath = Mid(CurDir(), 1, 2) & "\SierraDocs\Web"
         Directory.CreateDirectory(mStrLogpath)
-        Session("templocalpath") = mStrLogpath & "\TEMP"
+        Session("templocalpath") = mStrLogpath & "\TEMP\" & Session.SessionID
         Directory.CreateDirectory(Session("templocalpath"))
 
         WriteLog("Nuevo accesso || " & Request.UserAgent.ToString & " || " & Request.Url.ToString, " INFO")
@@ -715,8 +715,12 @@ Salida:
             Dim vString As String
             vString = Await Task_GetResp.Content.ReadAsStringAsync()
 
-            Dim rfcTicketResponse As RfcTicketResponse
-            rfcTicketResponse = JsonConvert.DeserializeObject(Of RfcTicketResponse)(vString, JSONDecimalSettings)
+            Dim rfcTicketResponse As New RfcTicketResponse
+            Try
+                rfcTicketResponse = If(JsonConvert.DeserializeObject(Of RfcTicketResponse)(vString, JSONDecimalSettings), rfcTicketResponse)
+            Catch ex As JsonException
+                WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
+            End Try
             If Task_GetResp.IsSuccessStatusCode Then
 
                 If Not Convert.ToBoolean(rfcTicketResponse.status) Then
@@ -740,8 +744,8 @@ Salida:
 
                     WriteLog("Se genero el archivo " & archivo)
                     HyperLink_Archivo.Text = "Descargar factura Pdf y Xml"
-                    HyperLink_Archivo.NavigateUrl = Request.Url.ToString.Replace(Request.Url.Segments(Request.Url.Segments.Length - 1), "Docs/") + HttpUtility.UrlPathEncode(archivo)
-                    HyperLink_Archivo.Visible = True
+                    HyperLink_Archivo.NavigateUrl = New Uri(Request.Url, "Docs/").ToString + HttpUtility.UrlPathEncode(archivo)
+                    HyperLink_Archivo.Visible = Not String.IsNullOrEmpty(archivo)
                     HyperLink_Pdf.Visible = False
                     btnCanc.Visible = True
                     SkuSearchButton.Enabled = True
@@ -791,7 +795,7 @@ Salida:
 
                 End If
             Else
-                If Not (Convert.ToBoolean(rfcTicketResponse.status)) Then
+                If Not (Convert.ToBoolean(rfcTicketResponse.status)) AndAlso Not String.IsNullOrEmpty(rfcTicketResponse.msg) Then
                     'El servidor mandó una respuesta negativa de servicio
                     WriteLog(rfcTicketResponse.msg)
                     lblMsg6.Visible = True
@@ -807,6 +811,10 @@ Salida:
                     ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SetFocus", "document.getElementById('" + txtSku.ClientID + "').focus();", True)
                 End If
             End If
+        Else
+            lblMsg6.Visible = True
+            lblMsg6.Text = "Sin conexion con el servidor, intente de nuevo"
+            SkuSearchButton.Enabled = True
         End If
     End Sub
 
@@ -850,8 +858,12 @@ Salida:
             Dim vString As String
             vString = Await Task_GetResp.Content.ReadAsStringAsync()
 
-            Dim rfcClientResponse As RfcClientResponse
-            rfcClientResponse = JsonConvert.DeserializeObject(Of RfcClientResponse)(vString, JSONDecimalSettings)
+            Dim rfcClientResponse As RfcClientResponse = Nothing
+            Try
+                rfcClientResponse = JsonConvert.DeserializeObject(Of RfcClientResponse)(vString, JSONDecimalSettings)
+            Catch ex As JsonException
+                WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
+            End Try
             lblMsg4.Visible = True
             If Task_GetResp.IsSuccessStatusCode Then
                 'Se encuentra el cliente en la base de datos
@@ -1012,7 +1024,11 @@ Salida:
             Dim addResponse As RfcClientResponse
             addResponse = New RfcClientResponse
             If Not String.IsNullOrEmpty(vString) Then
-                addResponse = JsonConvert.DeserializeObject(Of RfcClientResponse)(vString, JSONDecimalSettings)
+                Try
+                    addResponse = JsonConvert.DeserializeObject(Of RfcClientResponse)(vString, JSONDecimalSettings)
+                Catch ex As JsonException
+                    WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
+                End Try
             End If
 
             If Task_GetResp.IsSuccessStatusCode Then
@@ -1031,6 +1047,12 @@ Salida:
             End If
         End If
 
+        If Not SeGuardoBienElCliente Then
+            lblMsg4.Visible = True
+            lblMsg4.Text = "Error al grabar rfc"
+            lblMsg2.Visible = True
+            btnFac.Enabled = True
+        End If
         Return SeGuardoBienElCliente
     End Function
 
@@ -1063,7 +1085,11 @@ Salida:
 
             Dim respFactura As New RespFactura
             If Not String.IsNullOrEmpty(vString) Then
-                respFactura = JsonConvert.DeserializeObject(Of RespFactura)(vString, JSONDecimalSettings)
+                Try
+                    respFactura = JsonConvert.DeserializeObject(Of RespFactura)(vString, JSONDecimalSettings)
+                Catch ex As JsonException
+                    WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
+                End Try
                 lblMsg.Visible = True
                 lblMsg.Text = respFactura.msg
                 WriteLog("Respuesta: " & respFactura.msg)
@@ -1079,8 +1105,8 @@ Salida:
 
                 WriteLog("Se genero el archivo " & archivo)
                 HyperLink_Pdf.Text = "Descargar factura Pdf y Xml"
-                HyperLink_Pdf.NavigateUrl = Request.Url.ToString.Replace(Request.Url.Segments(Request.Url.Segments.Length - 1), "Docs/") + HttpUtility.UrlPathEncode(archivo)
-                HyperLink_Pdf.Visible = True
+                HyperLink_Pdf.NavigateUrl = New Uri(Request.Url, "Docs/").ToString + HttpUtility.UrlPathEncode(archivo)
+                HyperLink_Pdf.Visible = Not String.IsNullOrEmpty(archivo)
             Else 'Result Exception Else
                 If String.IsNullOrEmpty(lblMsg.Text) Then
                     lblMsg.Text = "Error al facturar CFDI " & Task_GetResp.StatusCode & " " & Task_GetResp.ReasonPhrase

@@ -30,12 +30,12 @@ Partial Public Class Obtener_Archivo
             Dim fs As New IO.FileStream(strNombreArchivo, IO.FileMode.Open, IO.FileAccess.Read)
             Dim br As New IO.BinaryReader(fs)
             Dim arrBytes As Byte() = br.ReadBytes(fs.Length)
+            fs.Close()
 
             Response.AddHeader("Content-type", "application/pdf")
             Response.AddHeader("Content-Disposition", "attachment; filename=" + IO.Path.GetFileName(strNombreArchivo))
             Response.BinaryWrite(arrBytes)
             Response.Flush()
-            fs.Close()
 
             Response.End()
         End If

@@ -48,6 +48,13 @@ Public Class claseImporteAtexto
         DblDecimal = Clase_DblImporte - DblEntero
         ' Cents round half up. For example, 10.256 gives Int(25.6 + 0.5) = 26.
         DblDecimal = Int(100 * (Clase_DblImporte - DblEntero + 0.005))
+        ' Cents that round up to 100 carry into the whole part, so 999.999 reads "UN MIL PESOS 00/100".
+        If DblDecimal = 100 Then
+            DblDecimal = 0
+            DblEntero = DblEntero + 1
+            StrEntero = Mid(Str(DblEntero), 2)
+            IntLongEntero = Len(StrEntero)
+        End If
         StrDecimal = Mid(Str(DblDecimal), 2)
         ' Single-digit cents are padded, so 5 becomes "05".
         If Len(StrDecimal) = 1 Then StrDecimal = "0" & StrDecimal
@@ -227,8 +234,8 @@ Public Class claseImporteAtexto
             Define_texto()
             If BolBanMiles = False Then
                 ' Both lower groups are zero here. For example, 2000000 gives "DOS MILLONES DE
-                ' PESOS 00/100 M.N.".
-                Clase_StrImporte = Clase_StrImporte & "DE PESOS " & StrDecimal_100
+                ' PESOS 00/100 M.N.", or "DOS MILLONES DE DOLARES 00/100 USD" in dollars.
+                Clase_StrImporte = Clase_StrImporte & "DE " & StrMonedaPlur & StrDecimal_100
             Else
                 Texto_Millones2()
             End If

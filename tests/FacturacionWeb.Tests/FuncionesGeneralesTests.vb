@@ -21,13 +21,16 @@ Public Class ImporteAtextoTests
     <InlineData(2000000, "(DOS MILLONES DE PESOS 00/100 M.N.)")>
     <InlineData(1234567.89, "(UN MILLON DOSCIENTOS TREINTA Y CUATRO MIL QUINIENTOS SESENTA Y SIETE PESOS 89/100 M.N.)")>
     <InlineData(21000015, "(VEINTE Y UN MILLONES QUINCE PESOS 00/100 M.N.)")>
+    <InlineData(999.999, "(UN MIL PESOS 00/100 M.N.)")>
     Public Sub Pesos(importe As Double, texto As String)
         Assert.Equal(texto, EnLetra(importe))
     End Sub
 
-    <Fact>
-    Public Sub Dolares()
-        Assert.Equal("(UN DOLAR 05/100 USD)", EnLetra(1.05, "D"))
+    <Theory>
+    <InlineData(1.05, "(UN DOLAR 05/100 USD)")>
+    <InlineData(2000000, "(DOS MILLONES DE DOLARES 00/100 USD)")>
+    Public Sub Dolares(importe As Double, texto As String)
+        Assert.Equal(texto, EnLetra(importe, "D"))
     End Sub
 End Class
 

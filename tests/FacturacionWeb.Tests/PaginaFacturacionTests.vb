@@ -53,6 +53,17 @@ Public Class PaginaFacturacionTests
         Assert.Equal(HttpStatusCode.OK, navegador.Cliente.GetAsync(navegador.Enlace("HyperLink_Archivo")).Result.StatusCode)
     End Sub
 
+    <Theory>
+    <InlineData(0, "", "Sin conexion con el servidor, intente de nuevo")>
+    <InlineData(502, "", "Busqueda 502 Bad Gateway")>
+    <InlineData(502, "<html><body>Bad Gateway</body></html>", "Busqueda 502 Bad Gateway")>
+    Public Sub BuscarNota_SinBackEndOErrorSinJson_LoDiceYDejaReintentar(estado As Integer, cuerpo As String, mensaje As String)
+        navegador.Abrir()
+        BackEndDePrueba.Con(estado, cuerpo, Sub() navegador.Pulsar("SkuSearchButton", "txtSku", "1002"))
+        Assert.Equal(mensaje, navegador.Texto("lblMsg6"))
+        Assert.True(navegador.Habilitado("SkuSearchButton"))
+    End Sub
+
     <Fact>
     Public Sub BuscarRfc_Conocido_LlenaElFormulario()
         navegador.BuscarNotaYRfc("1003", "cagm800101ab9")
@@ -70,6 +81,15 @@ Public Class PaginaFacturacionTests
         Assert.Equal({"", "MEXICO"}, {navegador.Valor("txtNom"), navegador.Valor("txtPai")})
     End Sub
 
+    <Fact>
+    Public Sub BuscarRfc_ErrorSinJson_MuestraElEstado()
+        navegador.Abrir()
+        navegador.Pulsar("SkuSearchButton", "txtSku", "1003")
+        BackEndDePrueba.Con(502, "<html><body>Bad Gateway</body></html>", Sub() navegador.Pulsar("RfcSearchButton", "txtRfc", "CAGM800101AB9"))
+        Assert.Equal("Busqueda 502 Bad Gateway", navegador.Texto("lblMsg4"))
+        Assert.True(navegador.Habilitado("RfcSearchButton"))
+    End Sub
+
     <Theory>
     <InlineData("ABC010101")>
     <InlineData("ABC0101011AB")>
@@ -81,6 +101,9 @@ Public Class PaginaFacturacionTests
 
     <Fact>
     Public Sub Facturar_GuardaElClienteYEnlazaElZipConPdfYXml()
+        ' A file of another customer's invoice, in the folder where the site writes the PDF and XML.
+        Dim ajeno As String = Navegador.CarpetaSitio.Substring(0, 2) & "/SierraDocs/Web/TEMP/A00000001_AJENO.xml"
+        File.WriteAllText(ajeno, "<otro/>")
         navegador.Facturar("1001", "FACT850505AB1", "txtNom", "Ferreteria el Clavo", "txtCp", "64100",
                            "txtEma", "Compras@Clavo.mx", "cmbUsoCfdi", "G01", "cmbRegimenFiscal", "626")
         Assert.Matches("^Factura A\d{8} generada$", navegador.Texto("lblMsg"))
@@ -97,6 +120,7 @@ Public Class PaginaFacturacionTests
 
         navegador.BuscarNotaYRfc("1003", "FACT850505AB1")
         Assert.Equal({"FERRETERIA EL CLAVO", "compras@clavo.mx"}, {navegador.Valor("txtNom"), navegador.Valor("txtEma")})
+        File.Delete(ajeno)
     End Sub
 
     <Fact>
@@ -105,6 +129,17 @@ Public Class PaginaFacturacionTests
         Assert.Equal("Error al grabar rfc 400 Falta el nombre del cliente", navegador.Texto("lblMsg4"))
         Assert.True(navegador.Habilitado("btnFac"))
         Assert.Null(navegador.Enlace("HyperLink_Pdf"))
+    End Sub
+
+    <Theory>
+    <InlineData(0, "", "Error al grabar rfc")>
+    <InlineData(200, "{""count"":0}", "Error al grabar rfc")>
+    <InlineData(502, "<html><body>Bad Gateway</body></html>", "Error al grabar rfc 502 Bad Gateway")>
+    Public Sub Facturar_ClienteNoGuardado_LoDiceYDejaReintentar(estado As Integer, cuerpo As String, mensaje As String)
+        navegador.BuscarNotaYRfc("1003", "CAGM800101AB9")
+        BackEndDePrueba.Con(estado, cuerpo, Sub() navegador.Pulsar("btnFac"))
+        Assert.Equal(mensaje, navegador.Texto("lblMsg4"))
+        Assert.True(navegador.Habilitado("btnFac"))
     End Sub
 
     <Fact>
