@@ -550,6 +550,18 @@ Salida:
         End Try
     End Function
 
+    ''' <summary>
+    ''' The back end's answer read as T, or sinRespuesta when it is not JSON (an error page, say).
+    ''' </summary>
+    Private Function Leer_Json(Of T)(vString As String, sinRespuesta As T) As T
+        Try
+            Return JsonConvert.DeserializeObject(Of T)(vString, JSONDecimalSettings)
+        Catch ex As JsonException
+            WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
+            Return sinRespuesta
+        End Try
+    End Function
+
     Public Function ZipFiles(ByVal strZipname As String, ByVal strFiles As String) As Boolean
         Try
 
@@ -716,11 +728,7 @@ Salida:
             vString = Await Task_GetResp.Content.ReadAsStringAsync()
 
             Dim rfcTicketResponse As New RfcTicketResponse
-            Try
-                rfcTicketResponse = If(JsonConvert.DeserializeObject(Of RfcTicketResponse)(vString, JSONDecimalSettings), rfcTicketResponse)
-            Catch ex As JsonException
-                WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
-            End Try
+            rfcTicketResponse = If(Leer_Json(vString, rfcTicketResponse), rfcTicketResponse)
             If Task_GetResp.IsSuccessStatusCode Then
 
                 If Not Convert.ToBoolean(rfcTicketResponse.status) Then
@@ -858,12 +866,8 @@ Salida:
             Dim vString As String
             vString = Await Task_GetResp.Content.ReadAsStringAsync()
 
-            Dim rfcClientResponse As RfcClientResponse = Nothing
-            Try
-                rfcClientResponse = JsonConvert.DeserializeObject(Of RfcClientResponse)(vString, JSONDecimalSettings)
-            Catch ex As JsonException
-                WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
-            End Try
+            Dim rfcClientResponse As RfcClientResponse
+            rfcClientResponse = Leer_Json(Of RfcClientResponse)(vString, Nothing)
             lblMsg4.Visible = True
             If Task_GetResp.IsSuccessStatusCode Then
                 'Se encuentra el cliente en la base de datos
@@ -1024,11 +1028,7 @@ Salida:
             Dim addResponse As RfcClientResponse
             addResponse = New RfcClientResponse
             If Not String.IsNullOrEmpty(vString) Then
-                Try
-                    addResponse = JsonConvert.DeserializeObject(Of RfcClientResponse)(vString, JSONDecimalSettings)
-                Catch ex As JsonException
-                    WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
-                End Try
+                addResponse = Leer_Json(vString, addResponse)
             End If
 
             If Task_GetResp.IsSuccessStatusCode Then
@@ -1085,11 +1085,7 @@ Salida:
 
             Dim respFactura As New RespFactura
             If Not String.IsNullOrEmpty(vString) Then
-                Try
-                    respFactura = JsonConvert.DeserializeObject(Of RespFactura)(vString, JSONDecimalSettings)
-                Catch ex As JsonException
-                    WriteLog("Respuesta no valida - " & ex.Message, "ERROR")
-                End Try
+                respFactura = Leer_Json(vString, respFactura)
                 lblMsg.Visible = True
                 lblMsg.Text = respFactura.msg
                 WriteLog("Respuesta: " & respFactura.msg)
