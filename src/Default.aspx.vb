@@ -959,7 +959,7 @@ Salida:
         lblMsg.Visible = False
         lblMsg.Text = String.Empty
 
-        If Await UpdatingRfcAaync() Then
+        If Await UpdatingRfcAsync() Then
             Await FacturarAsync()
         End If
 
@@ -967,7 +967,7 @@ Salida:
 
     End Sub
 
-    Private Async Function UpdatingRfcAaync() As Task(Of Boolean)
+    Private Async Function UpdatingRfcAsync() As Task(Of Boolean)
         WriteLog("Actualizando datos de cliente...")
         Dim regFiscal As String
         regFiscal = Me.cmbRegimenFiscal.SelectedItem.Text
