@@ -8,7 +8,6 @@ Imports System.Web.UI.WebControls
 Imports Newtonsoft.Json
 
 Imports FacturacionWeb.Models.Data
-Imports FacturacionWeb.Models.Flot
 Imports FacturacionWeb.Models.Request
 Imports FacturacionWeb.Models.Response
 Imports FacturacionWeb.Models.Sierra
