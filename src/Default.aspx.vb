@@ -1042,7 +1042,7 @@ Salida:
                 lblMsg4.Text = "Error al grabar rfc " & Task_GetResp.StatusCode & " " & Task_GetResp.ReasonPhrase
                 lblMsg2.Visible = True
                 btnFac.Enabled = True
-                Exit Function
+                Return False
             End If
         End If
 
