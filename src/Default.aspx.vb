@@ -109,10 +109,10 @@ Salida:
     Protected Sub WriteLog(ByVal str As String, Optional type As String = " INFO")
         Try
             Dim sdateNow As String = Date.Now.ToString("yyyy/MM/dd HH:mm:ss:ffff")
-            Dim guid As String = New String("")
-            Dim ticket As String = New String("")
-            Dim rfc As String = New String("")
-            Dim fact As String = New String("")
+            Dim guid As String = String.Empty
+            Dim ticket As String = String.Empty
+            Dim rfc As String = String.Empty
+            Dim fact As String = String.Empty
             If Not String.IsNullOrEmpty(Session("guid")) Then
                 guid = CType(Session("guid"), String)
             End If
@@ -126,7 +126,7 @@ Salida:
                 fact = "F: " & Session("fact") & " "
             End If
             Dim objWriter As New IO.StreamWriter(mStrLogpath & "\FactWeb_" & Date.Now.ToString("yyyyMMdd") & ".log", True)
-            objWriter.WriteLine(sdateNow & " " & type & " SessionID: " & Session.Contents.SessionID.ToUpper.ToString & " " & Request.Browser.Browser.ToString.PadLeft(10, " ") & " //>> " & ticket & rfc & fact & str)
+            objWriter.WriteLine(sdateNow & " " & type & " SessionID: " & Session.Contents.SessionID.ToUpper & " " & Request.Browser.Browser.PadLeft(10, " ") & " //>> " & ticket & rfc & fact & str)
             objWriter.Close()
         Catch ex As Exception
 
@@ -283,13 +283,13 @@ Salida:
             If IsNothing(usosCFDI) OrElse usosCFDI.Count = 0 Then
                 dtu = Text_To_DataTable(Server.MapPath("Sierra") & "\usoCFDI.csv", ",", False)
             Else
-                dtu = JsonConvert.DeserializeObject(Of DataTable)(JsonConvert.SerializeObject(usosCFDI).ToString)
+                dtu = JsonConvert.DeserializeObject(Of DataTable)(JsonConvert.SerializeObject(usosCFDI))
             End If
 
             If IsNothing(regimenFiscales) OrElse regimenFiscales.Count = 0 Then
                 dtr = Text_To_DataTable(Server.MapPath("Sierra") & "\regimenFiscal.csv", ",", False)
             Else
-                dtr = JsonConvert.DeserializeObject(Of DataTable)(JsonConvert.SerializeObject(regimenFiscales).ToString)
+                dtr = JsonConvert.DeserializeObject(Of DataTable)(JsonConvert.SerializeObject(regimenFiscales))
             End If
 
             dtr.Columns(0).ColumnName = "RegimenFiscal"
@@ -330,12 +330,10 @@ Salida:
     Public Sub Change_Perms(group As String, FolderPath As String)
 
         Try
-            Dim FolderUser As String = group
             Dim SecurityInfo As New System.IO.DirectoryInfo(FolderPath)
-            Dim Permisos As New System.Security.AccessControl.DirectorySecurity
-            Permisos = SecurityInfo.GetAccessControl()
+            Dim Permisos As System.Security.AccessControl.DirectorySecurity = SecurityInfo.GetAccessControl()
             Permisos.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(
-                FolderUser, System.Security.AccessControl.FileSystemRights.FullControl,
+                group, System.Security.AccessControl.FileSystemRights.FullControl,
                 System.Security.AccessControl.InheritanceFlags.ContainerInherit Or
                 System.Security.AccessControl.InheritanceFlags.ObjectInherit,
                 System.Security.AccessControl.PropagationFlags.None,
@@ -604,7 +602,6 @@ Salida:
             Dim iExitCode As Integer = pProcess.ExitCode
             pProcess.Close()
 
-            Dim sFolderName As String = New DirectoryInfo(strFiles.Remove(strFiles.Length - 2, 2)).Name
             If iExitCode = 0 Then
                 Return True
             ElseIf iExitCode = 1 Then
@@ -739,8 +736,7 @@ Salida:
                     ScriptManager.RegisterStartupScript(Me, Me.GetType(), "SetFocus", "document.getElementById('" + txtSku.ClientID + "').focus();", True)
                 ElseIf rfcTicketResponse.factura Then
                     'La nota ya está facturada por lo tanto solo muestro la factura, el boton Pdf, cancelar y boton archivos, máximo dos pruebas
-                    Dim pdfXmlfileName As String = rfcTicketResponse.datosFactura.fileName
-                    Session("filename") = pdfXmlfileName
+                    Session("filename") = rfcTicketResponse.datosFactura.fileName
 
                     Dim nfactura As String = rfcTicketResponse.datosFactura.serie & rfcTicketResponse.datosFactura.folio.ToString.PadLeft(8, "0")
                     lblMsg6.Visible = True
@@ -982,9 +978,9 @@ Salida:
         Dim solicitud As New RfcNewClientData
 
         solicitud.colonia = txtCol.Text.Trim.ToUpper
-        solicitud.rfc = txtRfc.Text.Trim.ToString.ToUpper
+        solicitud.rfc = txtRfc.Text.Trim.ToUpper
         solicitud.nombre = txtNom.Text.Trim.ToUpper
-        solicitud.estado = txtEdo.Text.Trim.ToUpper.Trim.ToUpper
+        solicitud.estado = txtEdo.Text.Trim.ToUpper
         solicitud.municipio = txtMun.Text.Trim.ToUpper
         solicitud.pais = txtPai.Text.Trim.ToUpper
         solicitud.email = txtEma.Text.Trim.ToLower
@@ -1008,7 +1004,7 @@ Salida:
 
         'Alta de nuevo cliente
         Dim content As HttpContent
-        content = New StringContent(JsonConvert.SerializeObject(solicitud, Formatting.Indented).ToString,
+        content = New StringContent(JsonConvert.SerializeObject(solicitud, Formatting.Indented),
                 Encoding.UTF8, "application/json")
         content.Headers.ContentType = New MediaTypeHeaderValue("application/json")
         Try
@@ -1067,7 +1063,7 @@ Salida:
         Dim cliente As HttpClient = HttpClientSingleton.Instance
         Dim Task_GetResp As HttpResponseMessage = New HttpResponseMessage
         Dim content As HttpContent
-        content = New StringContent(JsonConvert.SerializeObject(solicitud, Formatting.Indented).ToString,
+        content = New StringContent(JsonConvert.SerializeObject(solicitud, Formatting.Indented),
                 Encoding.UTF8, "application/json")
         content.Headers.ContentType = New MediaTypeHeaderValue("application/json")
         Try
@@ -1092,10 +1088,9 @@ Salida:
             If Task_GetResp.IsSuccessStatusCode Then
                 Finalizar()
                 btnReg.Visible = False
-                Dim pdfXmlfileName As String = respFactura.fileName
-                Session("filename") = pdfXmlfileName
+                Session("filename") = respFactura.fileName
                 Dim nfactura As String = respFactura.serie & respFactura.folio.ToString.PadLeft(8, "0")
-                WriteLog("Nota facturada con exito, Factura: " & respFactura.serie & respFactura.folio.ToString.PadLeft(8, "0"))
+                WriteLog("Nota facturada con exito, Factura: " & nfactura)
                 Dim archivo As String = GetPdfXml(respFactura.pdfFile64, respFactura.xmlFile64, respFactura.fileName, nfactura)
 
                 WriteLog("Se genero el archivo " & archivo)
